@@ -128,115 +128,116 @@ Partial Public Class MainWindow
 
             ' Cancelling the search dialog returns before the database is opened.
             If sourcefinding.ShowDialog = False Then Return
-            Dim OpenDatabase As OleDbConnection = New  _
-                   OleDbConnection(SoftwareSettings.DataConnection)
+            Using OpenDatabase As OleDbConnection = New  _
+                       OleDbConnection(SoftwareSettings.DataConnection)
 
-            OpenDatabase.Open()    'open the database
+                OpenDatabase.Open()    'open the database
 
-            Dim TableCommand As OleDbCommand = New  _
-                  OleDbCommand("Select * from Source_TB Where ID = @ID", OpenDatabase)
-            TableCommand.Parameters.Add( _
-                                New OleDbParameter("@ID", OleDbType.Integer)).Value = sourcefinding.SRID
+                Dim TableCommand As OleDbCommand = New  _
+                      OleDbCommand("Select * from Source_TB Where ID = @ID", OpenDatabase)
+                TableCommand.Parameters.Add( _
+                                    New OleDbParameter("@ID", OleDbType.Integer)).Value = sourcefinding.SRID
 
-            ' The ordinals read below follow the column order of the CREATE TABLE in
-            ' CreateAccessDatabase: 1 Description, 2 SourceData, 3 SourceType, 4 Authors, 5
-            ' DateStamp. Adding or reordering columns there shifts every Item index here.
-            Dim TableReader As OleDbDataReader = TableCommand.ExecuteReader 'setup a datareader to read the data
+                ' The ordinals read below follow the column order of the CREATE TABLE in
+                ' CreateAccessDatabase: 1 Description, 2 SourceData, 3 SourceType, 4 Authors, 5
+                ' DateStamp. Adding or reordering columns there shifts every Item index here.
+                Dim TableReader As OleDbDataReader = TableCommand.ExecuteReader 'setup a datareader to read the data
 
-            ' ID is the primary key, so this loop runs once or not at all. With no match the
-            ' editor keeps its text, but the file state below is still reset.
-            While TableReader.Read  'step through the records one at a time 
-                Dim tempstring As String = SoftwareSettings.UnZip(TableReader.Item(2))
-                TextCode.Text = ""
-                ' SourceType is stored as the combo box index plus one, the inverse of the mapping
-                ' in InsertCode: a stored 5 selects index 4, C#. Setting SelectedIndex raises
-                ' cbSourceTybe_SelectionChanged, which applies the highlighting. A type outside 1
-                ' to 17 leaves the editor empty.
-                If TableReader.Item(3) = 1 Then
-                    'ASP/XHTML
-                    Me.cbSourceTybe.SelectedIndex = 0
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 2 Then
-                    'Boo
-                    Me.cbSourceTybe.SelectedIndex = 1
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 3 Then
-                    'Coco
-                    Me.cbSourceTybe.SelectedIndex = 2
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 4 Then
-                    'CSS
-                    Me.cbSourceTybe.SelectedIndex = 3
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 5 Then
-                    'C#
-                    Me.cbSourceTybe.SelectedIndex = 4
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 6 Then
-                    'VB
-                    Me.cbSourceTybe.SelectedIndex = 5
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 7 Then
-                    'C++
-                    Me.cbSourceTybe.SelectedIndex = 6
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 8 Then
-                    'HTML
-                    Me.cbSourceTybe.SelectedIndex = 7
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 9 Then
-                    'Java
-                    Me.cbSourceTybe.SelectedIndex = 8
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 10 Then
-                    'JavaScript
-                    Me.cbSourceTybe.SelectedIndex = 9
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 11 Then
-                    'Patch
-                    Me.cbSourceTybe.SelectedIndex = 10
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 12 Then
-                    'PHP
-                    Me.cbSourceTybe.SelectedIndex = 11
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 13 Then
-                    'PowerShell
-                    Me.cbSourceTybe.SelectedIndex = 12
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 14 Then
-                    'TEX
-                    Me.cbSourceTybe.SelectedIndex = 13
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 15 Then
-                    'XML
-                    Me.cbSourceTybe.SelectedIndex = 14
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 16 Then
-                    'XMLDoc
-                    Me.cbSourceTybe.SelectedIndex = 15
-                    Me.TextCode.Text = tempstring
-                ElseIf TableReader.Item(3) = 17 Then
-                    'MarkDown
-                    Me.cbSourceTybe.SelectedIndex = 16
-                    Me.TextCode.Text = tempstring
-                End If
+                ' ID is the primary key, so this loop runs once or not at all. With no match the
+                ' editor keeps its text, but the file state below is still reset.
+                While TableReader.Read  'step through the records one at a time 
+                    Dim tempstring As String = SoftwareSettings.UnZip(TableReader.Item(2))
+                    TextCode.Text = ""
+                    ' SourceType is stored as the combo box index plus one, the inverse of the mapping
+                    ' in InsertCode: a stored 5 selects index 4, C#. Setting SelectedIndex raises
+                    ' cbSourceTybe_SelectionChanged, which applies the highlighting. A type outside 1
+                    ' to 17 leaves the editor empty.
+                    If TableReader.Item(3) = 1 Then
+                        'ASP/XHTML
+                        Me.cbSourceTybe.SelectedIndex = 0
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 2 Then
+                        'Boo
+                        Me.cbSourceTybe.SelectedIndex = 1
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 3 Then
+                        'Coco
+                        Me.cbSourceTybe.SelectedIndex = 2
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 4 Then
+                        'CSS
+                        Me.cbSourceTybe.SelectedIndex = 3
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 5 Then
+                        'C#
+                        Me.cbSourceTybe.SelectedIndex = 4
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 6 Then
+                        'VB
+                        Me.cbSourceTybe.SelectedIndex = 5
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 7 Then
+                        'C++
+                        Me.cbSourceTybe.SelectedIndex = 6
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 8 Then
+                        'HTML
+                        Me.cbSourceTybe.SelectedIndex = 7
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 9 Then
+                        'Java
+                        Me.cbSourceTybe.SelectedIndex = 8
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 10 Then
+                        'JavaScript
+                        Me.cbSourceTybe.SelectedIndex = 9
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 11 Then
+                        'Patch
+                        Me.cbSourceTybe.SelectedIndex = 10
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 12 Then
+                        'PHP
+                        Me.cbSourceTybe.SelectedIndex = 11
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 13 Then
+                        'PowerShell
+                        Me.cbSourceTybe.SelectedIndex = 12
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 14 Then
+                        'TEX
+                        Me.cbSourceTybe.SelectedIndex = 13
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 15 Then
+                        'XML
+                        Me.cbSourceTybe.SelectedIndex = 14
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 16 Then
+                        'XMLDoc
+                        Me.cbSourceTybe.SelectedIndex = 15
+                        Me.TextCode.Text = tempstring
+                    ElseIf TableReader.Item(3) = 17 Then
+                        'MarkDown
+                        Me.cbSourceTybe.SelectedIndex = 16
+                        Me.TextCode.Text = tempstring
+                    End If
 
-                ' A DBNull in Description, Authors or DateStamp cannot be converted to String and
-                ' ends in the error box.
-                tbDescription.Text = TableReader.Item(1)
-                tbAuthor.Text = TableReader.Item(4)
-                tbDate.Text = TableReader.Item(5)
-                ' Switches from the home page browser to the editor and toolbar.
-                Source1.Visibility = Windows.Visibility.Hidden
-                TextCode.Visibility = Windows.Visibility.Visible
-                toolBar.Visibility = Windows.Visibility.Visible
+                    ' A DBNull in Description, Authors or DateStamp cannot be converted to String and
+                    ' ends in the error box.
+                    tbDescription.Text = TableReader.Item(1)
+                    tbAuthor.Text = TableReader.Item(4)
+                    tbDate.Text = TableReader.Item(5)
+                    ' Switches from the home page browser to the editor and toolbar.
+                    Source1.Visibility = Windows.Visibility.Hidden
+                    TextCode.Visibility = Windows.Visibility.Visible
+                    toolBar.Visibility = Windows.Visibility.Visible
 
-            End While
-            TableReader.Close()   'close the reader
-            OpenDatabase.Close()  'close the database 
-            OpenDatabase.Dispose()
-            TableCommand.Dispose()
+                End While
+                TableReader.Close()   'close the reader
+                OpenDatabase.Close()  'close the database 
+                OpenDatabase.Dispose()
+                TableCommand.Dispose()
+            End Using
             ' Reset after loading because clearing and filling the editor raise TextChanged, which
             ' marks FileHasEdit while a file path is still set. A snippet from the database is not
             ' tied to a file, so the next Save opens the Save dialog.
@@ -347,8 +348,10 @@ Partial Public Class MainWindow
                                        New OleDb.OleDbParameter("@DateStamp", OleDbType.Date)).Value = Today
 
 
-                    conn.Open()
-                    comm.ExecuteNonQuery()
+                    Using conn
+                        conn.Open()
+                        comm.ExecuteNonQuery()
+                    End Using
                     conn.Close()
                     conn.Dispose()
 
@@ -384,8 +387,10 @@ Partial Public Class MainWindow
                     comm.Parameters.Add( _
                                        New OleDb.OleDbParameter("@DateStamp", OleDbType.Date)).Value = Today
 
-                    conn.Open()
-                    comm.ExecuteNonQuery()
+                    Using conn
+                        conn.Open()
+                        comm.ExecuteNonQuery()
+                    End Using
                     conn.Close()
                     conn.Dispose()
                     comm.Dispose()
@@ -526,7 +531,7 @@ Partial Public Class MainWindow
             Dim sb As New Text.StringBuilder
 
             sb.Append("mailto:" & UserEmail.ToString.Trim)
-            sb.Append("?subject=" & tbDescription.Text.Trim)
+            sb.Append("?subject=" & Uri.EscapeDataString(tbDescription.Text.Trim))
 
             ' The mailto link carries no body, so the code is copied to the clipboard for the user
             ' to paste into the mail.
@@ -624,10 +629,11 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' End stops the process at once, so Window_Closing does not run. There is no save prompt, and
-    ''' the window position and size are not stored.
+    ''' Close runs Window_Closing, which asks about unsaved edits and stores the window position and
+    ''' size; End then stops the process, other open windows included.
     ''' </summary>
     Private Sub MenuItem_Click_3(sender As Object, e As RoutedEventArgs)
+        Me.Close()
         End
     End Sub
 
@@ -716,8 +722,8 @@ Partial Public Class MainWindow
                     Using sw As StreamWriter = New StreamWriter(SourceFileInUse)
                         sw.Write(TextCode.Text)
                     End Using
+                    FileHasEdit = False
                 End If
-                FileHasEdit = False
             End If
 
         Catch ex As Exception
@@ -735,8 +741,9 @@ Partial Public Class MainWindow
     Private Sub PrintUsingDocumentCondensed(ByVal text As String, Optional ByVal printCaption As String = "")
         Try
             Dim highlighting As IHighlightingDefinition = Me.TextCode.SyntaxHighlighting
-            Dim highlighter As IHighlighter = New DocumentHighlighter(Me.TextCode.Document, highlighting)
-            ' Prints the editor's document using whatever highlighting is currently selected.
+            Dim highlighter As IHighlighter = If(highlighting Is Nothing, Nothing, New DocumentHighlighter(Me.TextCode.Document, highlighting))
+            ' Prints the editor's document using whatever highlighting is currently selected, or
+            ' plain when the type has none.
             Dim flowDocument = New FlowDocument(Utils.DocumentPrinter.ConvertTextDocumentToBlock(Me.TextCode.Document, highlighter))
             ' 100 device-independent units is about 1.04 inch at 96 units per inch, applied on
             ' every side.
@@ -779,12 +786,13 @@ Partial Public Class MainWindow
                 Dim document As New TextDocument(TextCode.Text)
 
                 Dim highlighting As IHighlightingDefinition = Me.TextCode.SyntaxHighlighting
-                Dim highlighte As IHighlighter = New DocumentHighlighter(document, highlighting)
+                Dim highlighte As IHighlighter = If(highlighting Is Nothing, Nothing, New DocumentHighlighter(document, highlighting))
                 Dim str As String = HtmlClipboard.CreateHtmlFragment(document, highlighte, Nothing, New HtmlOptions())
                 Dim lineCount As Integer = document.LineCount
-                ' HighlightLine takes 1-based line numbers, hence 1 To LineCount.
+                ' HighlightLine takes 1-based line numbers, hence 1 To LineCount. With no highlighter
+                ' a line is exported plain.
                 For lineNumber As Integer = 1 To lineCount
-                    Dim highlightedLine As HighlightedLine = highlighte.HighlightLine(lineNumber)
+                    Dim highlightedLine As HighlightedLine = If(highlighte Is Nothing, New HighlightedLine(document, document.GetLineByNumber(lineNumber)), highlighte.HighlightLine(lineNumber))
 
                     If My.Settings.LineNumbers = True Then
                         bodyStr = bodyStr & "<tr><td width=30>" & lineNumber & "</td><td>" & highlightedLine.ToHtml(New HtmlOptions()) & "<br></td></tr>"
@@ -888,6 +896,10 @@ Partial Public Class MainWindow
 
             If (result = True) Then
                 Dim fileName As String = openFileDialog1.FileName
+                'check for unsaved files
+                If FileHasEdit = True And SourceFileInUse <> "" Then
+                    If MsgBox("Do you want to save the changes to this file?", MsgBoxStyle.YesNo, Nothing) = MsgBoxResult.Yes Then SaveToFile()
+                End If
                 TextCode.Load(fileName)
                 'Set Source Type when opening file
                 Dim extensine As String = IO.Path.GetExtension(fileName)
@@ -938,8 +950,8 @@ Partial Public Class MainWindow
 
         Dim currentVersionNumber As String = My.Application.Info.Version.ToString()
 
-        Dim newVersionDownloadLink As String = "http://codeshelf.example/Downloads/OBTARIX%20Code%20Inventory.zip" 'Link where to download a new version.
-        Dim versionInfoLink As String = "http://codeshelf.example/Downloads/HSCI_fileinfo.txt" 'Link where to get version info.
+        Dim newVersionDownloadLink As String = "https://codeshelf.example/Downloads/OBTARIX%20Code%20Inventory.zip" 'Link where to download a new version.
+        Dim versionInfoLink As String = "https://codeshelf.example/Downloads/HSCI_fileinfo.txt" 'Link where to get version info.
 
         checkfornewversion(currentVersionNumber, newVersionDownloadLink, versionInfoLink)
 
@@ -953,9 +965,9 @@ Partial Public Class MainWindow
 
             Dim newVersionNumber As String
             Dim versionInformationLink As String = versionInfoLink
-            Dim wclient As New System.Net.WebClient
-            Dim reader As New System.IO.StreamReader(wclient.OpenRead(versionInformationLink))
-            newVersionNumber = reader.ReadToEnd
+            Using wclient As New System.Net.WebClient, reader As New System.IO.StreamReader(wclient.OpenRead(versionInformationLink))
+                newVersionNumber = reader.ReadToEnd
+            End Using
 
             If newVersionNumber <> currentVersion And newVersionNumber <> "" Then
                 Dim info As Integer

@@ -58,32 +58,33 @@ Class Search
                 SP = CDate(tbSearch.Text)
             End If
             Dim c As Integer = 0
-            Dim oleDBConn As New OleDbConnection(DataConnection)
-            oleDBConn.Open()
-            Dim oleDBcmd As New OleDbCommand(SS, oleDBConn)
-            ' OLE DB parameters are bound by position, so the "?" name is ignored.
-            If SP IsNot Nothing Then oleDBcmd.Parameters.AddWithValue("?", SP)
-            Dim IDR As OleDbDataReader = oleDBcmd.ExecuteReader()
-            While IDR.Read = True
-                If rb2.IsChecked = True Then
+            Using oleDBConn As New OleDbConnection(DataConnection)
+                oleDBConn.Open()
+                Dim oleDBcmd As New OleDbCommand(SS, oleDBConn)
+                ' OLE DB parameters are bound by position, so the "?" name is ignored.
+                If SP IsNot Nothing Then oleDBcmd.Parameters.AddWithValue("?", SP)
+                Dim IDR As OleDbDataReader = oleDBcmd.ExecuteReader()
+                While IDR.Read = True
+                    If rb2.IsChecked = True Then
 
-                    ' Column 2 holds the compressed code. Both sides are lowercased, so the match
-                    ' ignores case.
-                    Dim MyZipped As String = UnZip(IDR.Item(2)).ToLower
-                    If MyZipped.Contains(tbSearch.Text.ToLower) Then
+                        ' Column 2 holds the compressed code. Both sides are lowercased, so the match
+                        ' ignores case.
+                        Dim MyZipped As String = UnZip(IDR.Item(2)).ToLower
+                        If MyZipped.Contains(tbSearch.Text.ToLower) Then
+                            c += 1
+                            ' Column 3 is the numeric source type, shown as its name.
+                            dt.Rows.Add(IDR.Item(0), IDR.Item(1), GetSourceString(IDR.Item(3)))
+                        End If
+                    Else
                         c += 1
-                        ' Column 3 is the numeric source type, shown as its name.
                         dt.Rows.Add(IDR.Item(0), IDR.Item(1), GetSourceString(IDR.Item(3)))
                     End If
-                Else
-                    c += 1
-                    dt.Rows.Add(IDR.Item(0), IDR.Item(1), GetSourceString(IDR.Item(3)))
-                End If
-            End While
-            IDR.Close()
-            oleDBConn.Close()
-            oleDBConn.Dispose()
-            oleDBcmd.Dispose()
+                End While
+                IDR.Close()
+                oleDBConn.Close()
+                oleDBConn.Dispose()
+                oleDBcmd.Dispose()
+            End Using
             lbResults.Content = c & " Results"
             lvSearchR.DataContext = dt
             ' A Binding with no path binds ItemsSource to the DataContext itself, here the table.
@@ -105,18 +106,19 @@ Class Search
             dt.Columns.Add("SourceType", GetType(String))
             Dim SS As String = "Select * from Source_TB order by 2"
             Dim c As Integer = 0
-            Dim oleDBConn As New OleDbConnection(DataConnection)
-            oleDBConn.Open()
-            Dim oleDBcmd As New OleDbCommand(SS, oleDBConn)
-            Dim IDR As OleDbDataReader = oleDBcmd.ExecuteReader()
-            While IDR.Read = True
-                c += 1
-                dt.Rows.Add(IDR.Item(0), IDR.Item(1), GetSourceString(IDR.Item(3)))
-            End While
-            IDR.Close()
-            oleDBConn.Close()
-            oleDBConn.Dispose()
-            oleDBcmd.Dispose()
+            Using oleDBConn As New OleDbConnection(DataConnection)
+                oleDBConn.Open()
+                Dim oleDBcmd As New OleDbCommand(SS, oleDBConn)
+                Dim IDR As OleDbDataReader = oleDBcmd.ExecuteReader()
+                While IDR.Read = True
+                    c += 1
+                    dt.Rows.Add(IDR.Item(0), IDR.Item(1), GetSourceString(IDR.Item(3)))
+                End While
+                IDR.Close()
+                oleDBConn.Close()
+                oleDBConn.Dispose()
+                oleDBcmd.Dispose()
+            End Using
             lbResults.Content = c & " Results"
             lvSearchR.DataContext = dt
             lvSearchR.SetBinding(ListView.ItemsSourceProperty, New Binding)

@@ -55,7 +55,14 @@ Module SoftwareSettings
             ' written.
             ms.Position = 0
             Using zipStream As New GZipStream(ms, CompressionMode.Decompress)
-                zipStream.Read(buffer, 0, buffer.Length)
+                ' A Read may return fewer bytes than asked, so it is repeated until the buffer is
+                ' full or the data ends.
+                Dim total As Integer = 0
+                Dim count As Integer = -1
+                While total < buffer.Length And count <> 0
+                    count = zipStream.Read(buffer, total, buffer.Length - total)
+                    total += count
+                End While
             End Using
             Return System.Text.Encoding.Unicode.GetString(buffer, 0, buffer.Length)
 

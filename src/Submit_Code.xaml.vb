@@ -29,8 +29,8 @@ Public Class Submit_Code
     Private Sub Button_Click(sender As Object, e As RoutedEventArgs)
 
         ' The code text itself is not checked. The two flags become True only through the
-        ' SelectionChanged handlers.
-        If tbAuthor.Text = "" Or tbDescription.Text = "" Or CheckIfSourceTypeWasClicked = False Or CheckSubmitType = False Then
+        ' SelectionChanged handlers. Update and Delete need an existing entry loaded through cb3.
+        If tbAuthor.Text = "" Or tbDescription.Text = "" Or CheckIfSourceTypeWasClicked = False Or CheckSubmitType = False Or (cb2.SelectedIndex > 0 And SelectedID = 0) Then
             MsgBox("all fields must be filled out", MsgBoxStyle.Exclamation)
         Else
             Me.DialogResult = True
@@ -107,23 +107,24 @@ Public Class Submit_Code
             IDArray.Clear()
 
 
-            Dim cnx As New OleDbConnection(SoftwareSettings.DataConnection)
-            cnx.Open()
+            Using cnx As New OleDbConnection(SoftwareSettings.DataConnection)
+                cnx.Open()
 
-            ' "order by 2" sorts on the second column, the description.
-            Dim cmd As New OleDbCommand("Select * from Source_TB order by 2", cnx)
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+                ' "order by 2" sorts on the second column, the description.
+                Dim cmd As New OleDbCommand("Select * from Source_TB order by 2", cnx)
+                Dim dr As OleDbDataReader = cmd.ExecuteReader
 
-            While dr.Read()
+                While dr.Read()
 
-                IDArray.Add(dr.Item(0))
-                cb3.Items.Add(dr.Item(1))
+                    IDArray.Add(dr.Item(0))
+                    cb3.Items.Add(dr.Item(1))
 
-            End While
-            dr.Close()
-            cnx.Close()
-            cnx.Dispose()
-            cmd.Dispose()
+                End While
+                dr.Close()
+                cnx.Close()
+                cnx.Dispose()
+                cmd.Dispose()
+            End Using
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
@@ -134,30 +135,31 @@ Public Class Submit_Code
             ' Cleared first so that a lookup with no matching row does not leave the previous
             ' entry's code on screen.
             tbCode.Text = ""
-            Dim cnx As New OleDbConnection(SoftwareSettings.DataConnection)
-            cnx.Open()
-            ' OLE DB binds ? placeholders by position, so the parameters must be added in this
-            ' order. Their names are ignored.
-            Dim cmd As New OleDbCommand("Select * from Source_TB Where Description = ? and ID=?", cnx)
-            cmd.Parameters.AddWithValue("@Description", cb3.SelectedItem)
-            cmd.Parameters.AddWithValue("@ID", IDArray(cb3.SelectedIndex))
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            Using cnx As New OleDbConnection(SoftwareSettings.DataConnection)
+                cnx.Open()
+                ' OLE DB binds ? placeholders by position, so the parameters must be added in this
+                ' order. Their names are ignored.
+                Dim cmd As New OleDbCommand("Select * from Source_TB Where Description = ? and ID=?", cnx)
+                cmd.Parameters.AddWithValue("@Description", cb3.SelectedItem)
+                cmd.Parameters.AddWithValue("@ID", IDArray(cb3.SelectedIndex))
+                Dim dr As OleDbDataReader = cmd.ExecuteReader
 
-            While dr.Read()
-                SelectedID = dr.Item(0)
-                tbDescription.Text = dr.Item(1)
-                tbCode.Text = SoftwareSettings.UnZip(dr.Item(2))
-                ' Column 3 holds the source type counted from 1. For example, 5 becomes index 4,
-                ' which is C#.
-                cbSourceTybe.SelectedIndex = dr.Item(3) - 1
-                tbAuthor.Text = dr.Item(4)
+                While dr.Read()
+                    SelectedID = dr.Item(0)
+                    tbDescription.Text = dr.Item(1)
+                    tbCode.Text = SoftwareSettings.UnZip(dr.Item(2))
+                    ' Column 3 holds the source type counted from 1. For example, 5 becomes index 4,
+                    ' which is C#.
+                    cbSourceTybe.SelectedIndex = dr.Item(3) - 1
+                    tbAuthor.Text = dr.Item(4)
                 
-            End While
+                End While
                 dr.Close()
                 cnx.Close()
                 cnx.Dispose()
                 cmd.Dispose()
-            Catch ex As Exception
+            End Using
+        Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub

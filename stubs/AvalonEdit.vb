@@ -79,6 +79,18 @@ Namespace ICSharpCode.AvalonEdit.Document
         Friend Function GetLineText(ByVal lineNumber As Integer) As String
             Return lines(lineNumber - 1)
         End Function
+
+        Public Function GetLineByNumber(ByVal number As Integer) As DocumentLine
+            Return New DocumentLine(GetLineText(number))
+        End Function
+    End Class
+
+    Public NotInheritable Class DocumentLine
+        Friend ReadOnly Text As String
+
+        Friend Sub New(ByVal text As String)
+            Me.Text = text
+        End Sub
     End Class
 
 End Namespace
@@ -163,7 +175,11 @@ Namespace ICSharpCode.AvalonEdit.Highlighting
         Implements IHighlighter
         Private ReadOnly document As TextDocument
 
+        ''' <summary>
+        ''' Like the library's, it needs a definition.
+        ''' </summary>
         Public Sub New(ByVal document As TextDocument, ByVal definition As IHighlightingDefinition)
+            If definition Is Nothing Then Throw New ArgumentNullException(NameOf(definition))
             Me.document = document
         End Sub
 
@@ -180,6 +196,13 @@ Namespace ICSharpCode.AvalonEdit.Highlighting
         End Sub
 
         ''' <summary>
+        ''' The line with no highlighting.
+        ''' </summary>
+        Public Sub New(ByVal document As TextDocument, ByVal documentLine As DocumentLine)
+            Me.New(documentLine.Text)
+        End Sub
+
+        ''' <summary>
         ''' The line's text, HTML-encoded, with no colours.
         ''' </summary>
         Public Function ToHtml(ByVal options As HtmlOptions) As String
@@ -193,12 +216,14 @@ Namespace ICSharpCode.AvalonEdit.Highlighting
     Public NotInheritable Class HtmlClipboard
 
         ''' <summary>
-        ''' The whole document as HTML, a line each; the segment is not read.
+        ''' The whole document as HTML, a line each; the segment is not read. The highlighter may be
+        ''' Nothing.
         ''' </summary>
         Public Shared Function CreateHtmlFragment(ByVal document As TextDocument, ByVal highlighter As IHighlighter, ByVal segment As Object, ByVal options As HtmlOptions) As String
             Dim html As New System.Text.StringBuilder()
             For lineNumber As Integer = 1 To document.LineCount
-                html.Append(highlighter.HighlightLine(lineNumber).ToHtml(options)).AppendLine("<br>")
+                Dim line As HighlightedLine = If(highlighter Is Nothing, New HighlightedLine(document, document.GetLineByNumber(lineNumber)), highlighter.HighlightLine(lineNumber))
+                html.Append(line.ToHtml(options)).AppendLine("<br>")
             Next
             Return html.ToString()
         End Function
@@ -244,7 +269,8 @@ Namespace ICSharpCode.AvalonEdit.Utils
     Public NotInheritable Class DocumentPrinter
 
         ''' <summary>
-        ''' A paragraph with every line of the document, in order, one printed line each.
+        ''' A paragraph with every line of the document, in order, one printed line each. The
+        ''' highlighter may be Nothing.
         ''' </summary>
         Public Shared Function ConvertTextDocumentToBlock(ByVal document As TextDocument, ByVal highlighter As IHighlighter) As Block
             Dim paragraph As New Paragraph()

@@ -12,6 +12,14 @@ Public Class StoredCodeTests
     Public Sub UnZipGivesBackWhatZipStored()
         Dim source As String = "Public Sub Main()" & vbCrLf & vbTab & "MsgBox(""Grüße, 你好"")" & vbLf & "End Sub" & vbCrLf
         Assert.Equal(source, UnZip(Zip(source)))
+
+        ' A sample whose gzip data spans several reads of the decompressor.
+        Dim random As New Random(1)
+        Dim large As New System.Text.StringBuilder()
+        For i As Integer = 1 To 200000
+            large.Append(ChrW(AscW("a"c) + random.Next(26)))
+        Next
+        Assert.Equal(large.ToString(), UnZip(Zip(large.ToString())))
     End Sub
 
     <Fact>
