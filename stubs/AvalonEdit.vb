@@ -184,22 +184,18 @@ Namespace ICSharpCode.AvalonEdit.Highlighting
         End Sub
 
         Public Function HighlightLine(ByVal lineNumber As Integer) As HighlightedLine Implements IHighlighter.HighlightLine
-            Return New HighlightedLine(document.GetLineText(lineNumber))
+            Return New HighlightedLine(document, document.GetLineByNumber(lineNumber))
         End Function
     End Class
 
     Public Class HighlightedLine
         Private ReadOnly text As String
 
-        Friend Sub New(ByVal text As String)
-            Me.text = text
-        End Sub
-
         ''' <summary>
         ''' The line with no highlighting.
         ''' </summary>
         Public Sub New(ByVal document As TextDocument, ByVal documentLine As DocumentLine)
-            Me.New(documentLine.Text)
+            text = documentLine.Text
         End Sub
 
         ''' <summary>
