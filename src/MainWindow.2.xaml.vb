@@ -244,8 +244,8 @@ Partial Public Class MainWindow
             SourceFileInUse = ""
             FileHasEdit = False
 
-        Catch es As Exception
-            MsgBox(es.ToString, MsgBoxStyle.Critical)
+        Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
 
 
@@ -417,14 +417,14 @@ Partial Public Class MainWindow
 
             End If
 
-        Catch ela As Exception
-            MsgBox(ela.ToString, MsgBoxStyle.Critical)
+        Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 
     Private Sub MenuItem_Click_9(sender As Object, e As RoutedEventArgs)
-        Dim aboutwind As New Help()
-        aboutwind.Show()
+        Dim helpwindow As New Help()
+        helpwindow.Show()
 
     End Sub
     Private Sub TextCode_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TextCode.TextChanged
@@ -471,9 +471,9 @@ Partial Public Class MainWindow
 
             If SourceFileInUse <> "" Then
                 If FileHasEdit = True And SourceFileInUse <> "" Then
-                    Dim openexterntFile As MsgBoxResult
-                    openexterntFile = MsgBox("The file has not been saved do you want to the changes?", MsgBoxStyle.YesNo, Nothing)
-                    If openexterntFile = MsgBoxResult.Yes Then
+                    Dim Results As MsgBoxResult
+                    Results = MsgBox("The file has not been saved do you want to the changes?", MsgBoxStyle.YesNo, Nothing)
+                    If Results = MsgBoxResult.Yes Then
 
                         ' Writes the editor text first so the external program opens the current
                         ' contents. Answering No opens nothing.
@@ -715,9 +715,9 @@ Partial Public Class MainWindow
 
             Else
                 'Save to current OpenFile
-                Dim BackupResponse As MsgBoxResult
-                BackupResponse = MsgBox("This will save all changes to the open file do want to continue?", MsgBoxStyle.YesNo, Nothing)
-                If BackupResponse = MsgBoxResult.Yes Then
+                Dim Results As MsgBoxResult
+                Results = MsgBox("This will save all changes to the open file do want to continue?", MsgBoxStyle.YesNo, Nothing)
+                If Results = MsgBoxResult.Yes Then
                     ' Overwrites the open file with the editor text.
                     Using sw As StreamWriter = New StreamWriter(SourceFileInUse)
                         sw.Write(TextCode.Text)
@@ -752,8 +752,8 @@ Partial Public Class MainWindow
             If dlg.ShowDialog() = True Then
                 dlg.PrintDocument(DirectCast(flowDocument, IDocumentPaginatorSource).DocumentPaginator, printCaption)
             End If
-        Catch squ As Exception
-            MsgBox(squ.ToString, MsgBoxStyle.Critical)
+        Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
     Private Sub Button_Click_3(sender As Object, e As RoutedEventArgs)
@@ -786,13 +786,13 @@ Partial Public Class MainWindow
                 Dim document As New TextDocument(TextCode.Text)
 
                 Dim highlighting As IHighlightingDefinition = Me.TextCode.SyntaxHighlighting
-                Dim highlighte As IHighlighter = If(highlighting Is Nothing, Nothing, New DocumentHighlighter(document, highlighting))
-                Dim str As String = HtmlClipboard.CreateHtmlFragment(document, highlighte, Nothing, New HtmlOptions())
+                Dim highlighter As IHighlighter = If(highlighting Is Nothing, Nothing, New DocumentHighlighter(document, highlighting))
+                Dim str As String = HtmlClipboard.CreateHtmlFragment(document, highlighter, Nothing, New HtmlOptions())
                 Dim lineCount As Integer = document.LineCount
                 ' HighlightLine takes 1-based line numbers, hence 1 To LineCount. With no highlighter
                 ' a line is exported plain.
                 For lineNumber As Integer = 1 To lineCount
-                    Dim highlightedLine As HighlightedLine = If(highlighte Is Nothing, New HighlightedLine(document, document.GetLineByNumber(lineNumber)), highlighte.HighlightLine(lineNumber))
+                    Dim highlightedLine As HighlightedLine = If(highlighter Is Nothing, New HighlightedLine(document, document.GetLineByNumber(lineNumber)), highlighter.HighlightLine(lineNumber))
 
                     If My.Settings.LineNumbers = True Then
                         bodyStr = bodyStr & "<tr><td width=30>" & lineNumber & "</td><td>" & highlightedLine.ToHtml(New HtmlOptions()) & "<br></td></tr>"
@@ -902,29 +902,29 @@ Partial Public Class MainWindow
                 End If
                 TextCode.Load(fileName)
                 'Set Source Type when opening file
-                Dim extensine As String = IO.Path.GetExtension(fileName)
+                Dim extension As String = IO.Path.GetExtension(fileName)
                 ' These comparisons are case-sensitive, so ".CS" falls through to the extension
                 ' lookup. That branch leaves the combo box and tbSourceType unchanged.
-                If extensine = ".asp" Then
+                If extension = ".asp" Then
                     cbSourceTybe.SelectedIndex = 0
-                ElseIf extensine = ".aspx" Then
+                ElseIf extension = ".aspx" Then
                     cbSourceTybe.SelectedIndex = 0
-                ElseIf extensine = ".css" Then
+                ElseIf extension = ".css" Then
                     cbSourceTybe.SelectedIndex = 3
-                ElseIf extensine = ".cs" Then
+                ElseIf extension = ".cs" Then
                     cbSourceTybe.SelectedIndex = 4
-                ElseIf extensine = ".vb" Then
+                ElseIf extension = ".vb" Then
                     cbSourceTybe.SelectedIndex = 5
-                ElseIf extensine = ".html" Then
+                ElseIf extension = ".html" Then
                     cbSourceTybe.SelectedIndex = 7
-                ElseIf extensine = ".java" Then
+                ElseIf extension = ".java" Then
                     cbSourceTybe.SelectedIndex = 8
-                ElseIf extensine = ".php" Then
+                ElseIf extension = ".php" Then
                     cbSourceTybe.SelectedIndex = 11
-                ElseIf extensine = ".xml" Then
+                ElseIf extension = ".xml" Then
                     cbSourceTybe.SelectedIndex = 14
                 Else
-                    TextCode.SyntaxHighlighting = HighlightingManager.Instance.GetDefinitionByExtension(extensine)
+                    TextCode.SyntaxHighlighting = HighlightingManager.Instance.GetDefinitionByExtension(extension)
                 End If
 
                 SourceFileInUse = fileName
@@ -935,8 +935,8 @@ Partial Public Class MainWindow
             ' Stored even when the dialog is cancelled, like SaveDefaultExt.
             My.Settings.LoadDefaultExt = openFileDialog1.FilterIndex
 
-        Catch es As Exception
-            MsgBox(es.ToString, MsgBoxStyle.Critical)
+        Catch ex As Exception
+            MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try
     End Sub
 

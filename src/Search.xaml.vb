@@ -40,37 +40,37 @@ Class Search
             dt.Columns.Add("SourceType", GetType(String))
 
             ' This query is the default and is also used when the title option is checked.
-            Dim SS As String = "Select * from Source_TB Where Description LIKE ? order by Description"
+            Dim Query As String = "Select * from Source_TB Where Description LIKE ? order by Description"
             ' Wrapping the text in % makes LIKE match it anywhere, so "sort" becomes "%sort%".
-            Dim SP As Object = "%" & tbSearch.Text & "%"
-            If rb1.IsChecked = True Then SS = "Select * from Source_TB Where Description LIKE ? order by Description"
+            Dim QueryValue As Object = "%" & tbSearch.Text & "%"
+            If rb1.IsChecked = True Then Query = "Select * from Source_TB Where Description LIKE ? order by Description"
             If rb2.IsChecked = True Then
                 ' The code column is stored compressed, so SQL cannot match it. All rows are
                 ' fetched with no parameter, and the loop below does the filtering.
-                SS = "Select * from Source_TB order by Description"
-                SP = Nothing
+                Query = "Select * from Source_TB order by Description"
+                QueryValue = Nothing
             End If
-            If rb3.IsChecked = True Then SS = "Select * from Source_TB Where Authors LIKE ? order by Authors"
+            If rb3.IsChecked = True Then Query = "Select * from Source_TB Where Authors LIKE ? order by Authors"
             If rb4.IsChecked = True Then
-                SS = "Select * from Source_TB Where DateStamp = ? order by DateStamp"
+                Query = "Select * from Source_TB Where DateStamp = ? order by DateStamp"
                 ' CDate throws on text that is not a date, and the Catch reports it. Rows match
                 ' only when DateStamp equals the value exactly.
-                SP = CDate(tbSearch.Text)
+                QueryValue = CDate(tbSearch.Text)
             End If
             Dim c As Integer = 0
             Using oleDBConn As New OleDbConnection(DataConnection)
                 oleDBConn.Open()
-                Dim oleDBcmd As New OleDbCommand(SS, oleDBConn)
+                Dim oleDBcmd As New OleDbCommand(Query, oleDBConn)
                 ' OLE DB parameters are bound by position, so the "?" name is ignored.
-                If SP IsNot Nothing Then oleDBcmd.Parameters.AddWithValue("?", SP)
+                If QueryValue IsNot Nothing Then oleDBcmd.Parameters.AddWithValue("?", QueryValue)
                 Dim IDR As OleDbDataReader = oleDBcmd.ExecuteReader()
                 While IDR.Read = True
                     If rb2.IsChecked = True Then
 
                         ' Column 2 holds the compressed code. Both sides are lowercased, so the match
                         ' ignores case.
-                        Dim MyZipped As String = UnZip(IDR.Item(2)).ToLower
-                        If MyZipped.Contains(tbSearch.Text.ToLower) Then
+                        Dim UnZippedCode As String = UnZip(IDR.Item(2)).ToLower
+                        If UnZippedCode.Contains(tbSearch.Text.ToLower) Then
                             c += 1
                             ' Column 3 is the numeric source type, shown as its name.
                             dt.Rows.Add(IDR.Item(0), IDR.Item(1), GetSourceString(IDR.Item(3)))
@@ -104,11 +104,11 @@ Class Search
             dt.Columns.Add("ID", GetType(Integer))
             dt.Columns.Add("Description", GetType(String))
             dt.Columns.Add("SourceType", GetType(String))
-            Dim SS As String = "Select * from Source_TB order by 2"
+            Dim Query As String = "Select * from Source_TB order by 2"
             Dim c As Integer = 0
             Using oleDBConn As New OleDbConnection(DataConnection)
                 oleDBConn.Open()
-                Dim oleDBcmd As New OleDbCommand(SS, oleDBConn)
+                Dim oleDBcmd As New OleDbCommand(Query, oleDBConn)
                 Dim IDR As OleDbDataReader = oleDBcmd.ExecuteReader()
                 While IDR.Read = True
                     c += 1
