@@ -524,13 +524,13 @@ Partial Public Class MainWindow
         ' Set a default value for the input box.
         Dim DefaultResponse As String = ""
         ' InputBox returns an empty string on Cancel, the same as for an empty entry.
-        Dim UserEmail As Object = InputBox(Message, Title, DefaultResponse)
+        Dim UserEmail As String = InputBox(Message, Title, DefaultResponse)
         ' If the user selects Cancel, the InputBox function 
         ' returns a zero-length string.
         If UserEmail <> "" Then
             Dim sb As New Text.StringBuilder
 
-            sb.Append("mailto:" & UserEmail.ToString.Trim)
+            sb.Append("mailto:" & UserEmail.Trim)
             sb.Append("?subject=" & Uri.EscapeDataString(tbDescription.Text.Trim))
 
             ' The mailto link carries no body, so the code is copied to the clipboard for the user
@@ -964,26 +964,23 @@ Partial Public Class MainWindow
         Try
 
             Dim newVersionNumber As String
-            Dim versionInformationLink As String = versionInfoLink
-            Using wclient As New System.Net.WebClient, reader As New System.IO.StreamReader(wclient.OpenRead(versionInformationLink))
+            Using wclient As New System.Net.WebClient, reader As New System.IO.StreamReader(wclient.OpenRead(versionInfoLink))
                 newVersionNumber = reader.ReadToEnd
             End Using
 
             If newVersionNumber <> currentVersion And newVersionNumber <> "" Then
-                Dim info As Integer
-                info = (MsgBox("New version available: " + newVersionNumber + vbNewLine + "Do you wish to download it?", MsgBoxStyle.YesNo, Nothing))
-                ' 6 is the value of MsgBoxResult.Yes.
-                If info = 6 Then
+                Dim info As MsgBoxResult
+                info = MsgBox("New version available: " + newVersionNumber + vbNewLine + "Do you wish to download it?", MsgBoxStyle.YesNo, Nothing)
+                If info = MsgBoxResult.Yes Then
                     Dim saveFileDialog1 As New Microsoft.Win32.SaveFileDialog()
                     saveFileDialog1.Title = "Download OBTARIX Code Inventory Update"
                     saveFileDialog1.FileName = "OBTARIX Code Inventory"
                     saveFileDialog1.FilterIndex = 0
                     saveFileDialog1.Filter = "ZIP File (*.zip)|*.zip"
                     If (saveFileDialog1.ShowDialog() = True) Then
-                        Dim filize As String = saveFileDialog1.FileName
                         ' Shows progress UI, waits up to 5000 ms for the connection and overwrites
                         ' any existing file at the chosen path.
-                        My.Computer.Network.DownloadFile(newVersionDownloadLink, filize, Nothing, Nothing, True, 5000, True)
+                        My.Computer.Network.DownloadFile(newVersionDownloadLink, saveFileDialog1.FileName, Nothing, Nothing, True, 5000, True)
                     End If
 
                     Return

@@ -27,7 +27,6 @@ Module SoftwareSettings
         End Using
 
         ms.Position = 0
-        Dim outStream As New MemoryStream()
 
         ' New Byte(n - 1) allocates n elements, so the array exactly fits the compressed data.
         Dim compressed As Byte() = New Byte(CInt(ms.Length - 1)) {}
