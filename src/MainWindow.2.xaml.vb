@@ -787,7 +787,6 @@ Partial Public Class MainWindow
 
                 Dim highlighting As IHighlightingDefinition = Me.TextCode.SyntaxHighlighting
                 Dim highlighter As IHighlighter = If(highlighting Is Nothing, Nothing, New DocumentHighlighter(document, highlighting))
-                Dim str As String = HtmlClipboard.CreateHtmlFragment(document, highlighter, Nothing, New HtmlOptions())
                 Dim lineCount As Integer = document.LineCount
                 ' HighlightLine takes 1-based line numbers, hence 1 To LineCount. With no highlighter
                 ' a line is exported plain.

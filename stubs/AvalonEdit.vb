@@ -209,22 +209,6 @@ Namespace ICSharpCode.AvalonEdit.Highlighting
     Public Class HtmlOptions
     End Class
 
-    Public NotInheritable Class HtmlClipboard
-
-        ''' <summary>
-        ''' The whole document as HTML, a line each; the segment is not read. The highlighter may be
-        ''' Nothing.
-        ''' </summary>
-        Public Shared Function CreateHtmlFragment(ByVal document As TextDocument, ByVal highlighter As IHighlighter, ByVal segment As Object, ByVal options As HtmlOptions) As String
-            Dim html As New System.Text.StringBuilder()
-            For lineNumber As Integer = 1 To document.LineCount
-                Dim line As HighlightedLine = If(highlighter Is Nothing, New HighlightedLine(document, document.GetLineByNumber(lineNumber)), highlighter.HighlightLine(lineNumber))
-                html.Append(line.ToHtml(options)).AppendLine("<br>")
-            Next
-            Return html.ToString()
-        End Function
-    End Class
-
 End Namespace
 
 Namespace ICSharpCode.AvalonEdit.Search
